@@ -140,21 +140,21 @@ Partial Public Class DateTimeBox
     ''' Copies this control's settings to box and AMPM at the time it runs. If any step throws, the
     ''' steps after it are skipped.
     ''' </summary>
-    Private Sub DateTimeBox_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DateTimeBox_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
             With Me.box
                 .DelimiterChar = Me.DelimiterChar
-                .FormatType = Me.DateTimeFormat
-                .NotEmptyValue = Me.notEmptyOnly
+                .DateTimeFormat = Me.DateTimeFormat
+                .notEmptyOnly = Me.notEmptyOnly
                 .ProblemColor = Me.ProblemColor
-                .Text_Changed = Me.DefaultValue
-                .MessageBoxVisible = Me.ErrMessageVisible
-                .NumericMessage = Me.ErrMessageNumericOnly
-                .MonthMessage = Me.ErrMessageMaxMonths
-                .MinuteMessage = Me.ErrMessageMaxMinutes
-                .HourMessage = Me.ErrMessageMaxHours
-                .DayMessage = Me.ErrMessageRightDay
-                .YearMessage = Me.ErrMessageYearsStart
+                .DefaultValue = Me.DefaultValue
+                .ErrMessageVisible = Me.ErrMessageVisible
+                .ErrMessageNumericOnly = Me.ErrMessageNumericOnly
+                .ErrMessageMaxMonths = Me.ErrMessageMaxMonths
+                .ErrMessageMaxMinutes = Me.ErrMessageMaxMinutes
+                .ErrMessageMaxHours = Me.ErrMessageMaxHours
+                .ErrMessageRightDay = Me.ErrMessageRightDay
+                .ErrMessageYearsStart = Me.ErrMessageYearsStart
                 .BackColor = Me.box_BackColor
                 .BackgroundImage = Me.BackgroundImage
                 .AccessibleDescription = Me.AccessibleDescription
@@ -258,5 +258,104 @@ Partial Public Class DateTimeBox
 
     Private Sub box_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles box.MouseDown
         RaiseEvent MouseDown(Me, e)
+    End Sub
+
+    Private Sub box_Invalidated(ByVal sender As Object, ByVal e As System.Windows.Forms.InvalidateEventArgs) Handles box.Invalidated
+        RaiseEvent Invalidated(Me, e)
+    End Sub
+
+    Private Sub box_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles box.KeyDown
+        RaiseEvent KeyDown(Me, e)
+    End Sub
+
+    Private Sub box_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles box.KeyPress
+        RaiseEvent KeyPress(Me, e)
+    End Sub
+
+    Private Sub box_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles box.KeyUp
+        RaiseEvent KeyUp(Me, e)
+    End Sub
+
+    Private Sub box_Layout(ByVal sender As Object, ByVal e As System.Windows.Forms.LayoutEventArgs) Handles box.Layout
+        RaiseEvent Layout(Me, e)
+    End Sub
+
+    Private Sub box_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles box.MouseUp
+        RaiseEvent MouseUp(Me, e)
+    End Sub
+
+    Private Sub box_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles box.MouseWheel
+        RaiseEvent MouseWheel(Me, e)
+    End Sub
+
+    Private Sub box_Move(ByVal sender As Object, ByVal e As System.EventArgs) Handles box.Move
+        RaiseEvent Move(Me, e)
+    End Sub
+
+    Private Sub box_RightToLeftChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles box.RightToLeftChanged
+        RaiseEvent RightToLeftChanged(Me, e)
+    End Sub
+
+    Private Sub box_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles box.TextChanged
+        RaiseEvent ValueChanged(Me, e)
+    End Sub
+
+    Private Sub box_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles box.Validated
+        RaiseEvent Validated(Me, e)
+    End Sub
+
+    Private Sub box_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles box.VisibleChanged
+        RaiseEvent VisibleChanged(Me, e)
+    End Sub
+
+    ''' <summary>
+    ''' The AMPM label's handlers raise the AMPM events in the same way, with Me as sender.
+    ''' </summary>
+    Private Sub AMPM_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.Click
+        RaiseEvent AMPMClick(Me, e)
+    End Sub
+
+    Private Sub AMPM_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.DoubleClick
+        RaiseEvent AMPMDoubleClick(Me, e)
+    End Sub
+
+    Private Sub AMPM_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.Enter
+        RaiseEvent AMPMEnter(Me, e)
+    End Sub
+
+    Private Sub AMPM_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.GotFocus
+        RaiseEvent AMPMGotFocus(Me, e)
+    End Sub
+
+    Private Sub AMPM_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.Leave
+        RaiseEvent AMPMLeave(Me, e)
+    End Sub
+
+    Private Sub AMPM_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.LostFocus
+        RaiseEvent AMPMLostFocus(Me, e)
+    End Sub
+
+    Private Sub AMPM_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AMPM.MouseDown
+        RaiseEvent AMPMMouseDown(Me, e)
+    End Sub
+
+    Private Sub AMPM_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.MouseEnter
+        RaiseEvent AMPMMouseEnter(Me, e)
+    End Sub
+
+    Private Sub AMPM_MouseHover(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.MouseHover
+        RaiseEvent AMPMMouseHover(Me, e)
+    End Sub
+
+    Private Sub AMPM_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles AMPM.MouseLeave
+        RaiseEvent AMPMMouseLeave(Me, e)
+    End Sub
+
+    Private Sub AMPM_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AMPM.MouseMove
+        RaiseEvent AMPMMouseMove(Me, e)
+    End Sub
+
+    Private Sub AMPM_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AMPM.MouseUp
+        RaiseEvent AMPMMouseUp(Me, e)
     End Sub
 End Class

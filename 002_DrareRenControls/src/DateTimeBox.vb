@@ -10,7 +10,7 @@ Partial Public Class DateTimeBox
     ''' The inner text box does the masked entry and validation. The setters below forward
     ''' format, colors and messages to it.
     ''' </summary>
-    Private WithEvents box As DateTimeTextBox
+    Private WithEvents box As DateTimeMaskedEdit
     ''' <summary>
     ''' This label is docked to the right. It is shown only for 12-hour formats.
     ''' </summary>
@@ -21,10 +21,18 @@ Partial Public Class DateTimeBox
     ''' </summary>
     Private WithEvents BTN As DataGridBtn
     Private components As System.ComponentModel.IContainer
+
+    Public Sub New()
+        InitializeComponent()
+        ' The values the DefaultValue attributes below declare.
+        DelimiterChar = "/"
+        ErrMessageVisible = True
+        DateTimeFormat = Stencils.DDMMYYYY
+    End Sub
 #Region " Designer Code "
     <DebuggerStepThrough()> Private Sub InitializeComponent()
         '### DateTimeBox
-        box = New DateTimeTextBox
+        box = New DateTimeMaskedEdit
         Me.Height = box.Height
         Me.Width = box.Width
 
@@ -155,16 +163,16 @@ Partial Public Class DateTimeBox
         Get
             ' Getters return the stored field, not the inner box's value. A change the box
             ' makes to its own copy is not seen here.
-            Return _DateTimeFormat
+            Return m_Stencil
         End Get
         Set(ByVal value As Stencils)
             ' Each setter stores the value first and then forwards it to the inner box, so the
             ' field and the box agree after every assignment.
-            _DateTimeFormat = value
-            box.DateTimeFormat = _DateTimeFormat
+            m_Stencil = value
+            box.DateTimeFormat = m_Stencil
             ' The indicator shows only for the two 12-hour stencils. Any other format hides it
             ' again, including a switch from 12-hour to 24-hour.
-            AMPM.Visible = _DateTimeFormat = Stencils.HHMM12 Or _DateTimeFormat = Stencils.HHMMSS12
+            AMPM.Visible = m_Stencil = Stencils.HHMM12 Or m_Stencil = Stencils.HHMMSS12
         End Set
     End Property
 
@@ -172,21 +180,21 @@ Partial Public Class DateTimeBox
     ''' This field starts at zero, which matches DefaultValue(0). The inner box only receives a
     ''' format once the setter runs.
     ''' </summary>
-    Private _DateTimeFormat As Stencils
+    Private m_Stencil As Stencils
 
     <Browsable(True), Category("Appearance"), RefreshProperties(System.ComponentModel.RefreshProperties.Repaint), _
        Description("Define separator char"), DefaultValue("/")> Public Property DelimiterChar() As String
         Get
-            Return _DelimeterChar
+            Return m_Delimiter
         End Get
         Set(ByVal value As String)
             ' The value is forwarded without checks. What a multi-character or empty separator
             ' does depends on the inner box.
-            _DelimeterChar = value
-            box.DelimiterChar = _DelimeterChar
+            m_Delimiter = value
+            box.DelimiterChar = m_Delimiter
         End Set
     End Property
-    Private _DelimeterChar As String
+    Private m_Delimiter As String
 
     <Browsable(True), Category("Values"), RefreshProperties(System.ComponentModel.RefreshProperties.Repaint), _
        Description("Define if DateTime Box cannot be blank"), DefaultValue(False)> Public Property notEmptyOnly() As Boolean
@@ -217,13 +225,13 @@ Partial Public Class DateTimeBox
     <Browsable(True), Category("Appearance"), RefreshProperties(System.ComponentModel.RefreshProperties.Repaint), _
         Description("Use Date Picker within DateTime box or not")> Public Property UseDateTimePicker() As Boolean
         Get
-            Return _UseDateTimePicker
+            Return m_ShowDatePicker
         End Get
         Set(ByVal value As Boolean)
-            _UseDateTimePicker = value
+            m_ShowDatePicker = value
         End Set
     End Property
-    Private _UseDateTimePicker As Boolean
+    Private m_ShowDatePicker As Boolean
 
     <Browsable(True), Category("Appearance"), RefreshProperties(System.ComponentModel.RefreshProperties.Repaint), _
     Description("Define warning color for DateTime box")> Public Property ProblemColor() As System.Drawing.Color
@@ -471,6 +479,6 @@ Partial Public Class DateTimeBox
     Private _AMPM_Font As System.Drawing.Font
 #End Region
 
-    Private _TextValue As String
-    Private _DateValue As DateTime
+    Private m_DateTimeString As String
+    Private m_DateTimeValue As DateTime
 End Class

@@ -95,6 +95,14 @@ Public Class XPButton
 
     Private BaseDate As DateSettings
 
+    Public Sub New()
+        DN = New Rectangle(1) {}
+        UN = New Rectangle(7) {}
+        ' OnParentChanged gives the button a transparent BackColor.
+        SetStyle(ControlStyles.SupportsTransparentBackColor, True)
+        Size = New Size(75, 23)
+    End Sub
+
     <Description("Button caption text (String)")> _
     <Category("Values")> _
     <RefreshProperties(RefreshProperties.Repaint)> _
@@ -482,6 +490,7 @@ Public Class XPButton
         Dim myGraphicsPath As System.Drawing.Drawing2D.GraphicsPath = _
             New System.Drawing.Drawing2D.GraphicsPath()
         myGraphicsPath.AddLines(x)
+        myGraphicsPath.CloseFigure()
         Me.Region = New System.Drawing.Region(myGraphicsPath)
 
         Me.BackColor = System.Drawing.Color.FromKnownColor(KnownColor.Transparent)

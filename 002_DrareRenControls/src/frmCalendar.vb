@@ -31,13 +31,13 @@
     Protected Overrides Sub WndProc(ByRef m As Message)     'Messageを受け取る部分
         ' WM_MOUSELEAVE is handled here and is not passed to the base class. Moving onto a
         ' child control also makes the form get this message, so the bounds check below keeps
-        ' the window open in that case.
+        ' the window open in that case. With MouseLeaveClose False it stays open.
         If m.Msg = &H2A3 Then   ' WM_MouseLEAVE
             Try
                 ' Left and Top of this borderless top-level form are screen coordinates, which
                 ' matches Cursor.Position.
                 Dim r As New Rectangle(Me.Left, Me.Top, Me.Width, Me.Height)
-                If Not r.Contains(Cursor.Position) Then Me.Close()
+                If MouseLeaveClose And Not r.Contains(Cursor.Position) Then Me.Close()
             Catch ex As Exception
 
             End Try

@@ -1,0 +1,58 @@
+Imports System.Globalization
+Imports System.Threading
+
+Module Helpers
+
+    Public Const WM_CHAR As Integer = &H102
+
+    ' Calls a protected member of a control, as Windows Forms does.
+    Function CallProtected(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, args)
+    End Function
+
+    ' Sends a window message to the control's own window procedure.
+    Sub Send(ByVal c As Control, ByVal msg As Integer, ByVal wParam As Integer, Optional ByVal lParam As Integer = 0)
+        CallProtected(c, "WndProc", Message.Create(c.Handle, msg, New IntPtr(wParam), New IntPtr(lParam)))
+    End Sub
+
+    Sub TypeText(ByVal c As Control, ByVal text As String)
+        For Each ch As Char In text
+            Send(c, WM_CHAR, AscW(ch))
+        Next
+    End Sub
+
+    ' The controls read month names and the PM marker from the current culture.
+    Sub UseUSCulture()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
+    End Sub
+
+    Function ShowOnForm(ByVal ParamArray controls() As Control) As Form
+        UseUSCulture()
+        Dim f As New Form
+        f.Controls.AddRange(controls)
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ' A DateTimeBox holds its inner box, the AM/PM label and the picker button, in that order.
+    Function Inner(ByVal d As DateTimeBox) As TextBox
+        Return CType(d.Controls(0), TextBox)
+    End Function
+
+    Function AmPm(ByVal d As DateTimeBox) As Label
+        Return CType(d.Controls(1), Label)
+    End Function
+
+    Function PickerButton(ByVal d As DateTimeBox) As Object
+        Return d.Controls(2)
+    End Function
+
+    ' The message the inner box shows in its tooltip.
+    Function TipOf(ByVal d As DateTimeBox) As String
+        Dim box As TextBox = Inner(d)
+        Dim tip As ToolTip = CType(box.GetType().GetField("ToolTip1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box), ToolTip)
+        Return tip.GetToolTip(box)
+    End Function
+
+End Module
