@@ -21,6 +21,7 @@ Public Class MainForm
         ClientSize = New Size(300, 240)
 
         TimeBox.DateTimeFormat = Stencils.HHMM12
+        TimeBox.DelimiterChar = ":"
         TimeBox.SetBounds(12, 12, 120, 20)
         DateBox.DateTimeFormat = Stencils.DDMMYYYY
         DateBox.UseDateTimePicker = True

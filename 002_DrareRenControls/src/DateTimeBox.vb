@@ -29,6 +29,7 @@ Partial Public Class DateTimeBox
         ErrMessageVisible = True
         DateTimeFormat = Stencils.DDMMYYYY
     End Sub
+
 #Region " Designer Code "
     <DebuggerStepThrough()> Private Sub InitializeComponent()
         '### DateTimeBox

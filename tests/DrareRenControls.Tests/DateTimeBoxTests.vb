@@ -26,7 +26,6 @@ Public Class DateTimeBoxTests
                                        .AMPM_BackColor = Color.Navy, .AMPM_Enabled = True}
         Assert.False(Inner(d).ReadOnly)
         Using f = ShowOnForm(d)
-            f.BackColor = Color.Honeydew
             Assert.True(Inner(d).ReadOnly)
             Assert.Equal("start time", Inner(d).AccessibleDescription)
             Assert.Equal(Color.Navy, AmPm(d).BackColor)
@@ -39,18 +38,13 @@ Public Class DateTimeBoxTests
         Dim d As New DateTimeBox With {.DateTimeFormat = Stencils.HHMM24, .DelimiterChar = ":"}
         Using f = ShowOnForm(d)
             Dim box As TextBox = Inner(d)
-            Dim typed = Function(keys As String) As String
-                            box.Text = ""
-                            TypeText(box, keys)
-                            Return box.Text
-                        End Function
-            Assert.Equal("12:34", typed("1234"))
-            Assert.Equal("07:", typed("7"))
-            Assert.Equal("02:5", typed("25"))
-            Assert.Equal("12:", typed("12x"))
+            Assert.Equal("12:34", TypedInto(box, "1234"))
+            Assert.Equal("07:", TypedInto(box, "7"))
+            Assert.Equal("02:5", TypedInto(box, "25"))
+            Assert.Equal("12:", TypedInto(box, "12x"))
             Assert.Equal("Only digits and : are allowed in a time", TipOf(d))
             d.DateTimeFormat = Stencils.HHMM12
-            Assert.Equal("01:3", typed("13"))
+            Assert.Equal("01:3", TypedInto(box, "13"))
             Assert.Equal("AM", AmPm(d).Text)
             TypeText(box, "p")
             Assert.Equal("PM", AmPm(d).Text)
@@ -62,22 +56,17 @@ Public Class DateTimeBoxTests
         Dim d As New DateTimeBox With {.DateTimeFormat = Stencils.YYYYMMDD, .ErrMessageRightDay = "no such day"}
         Using f = ShowOnForm(d)
             Dim box As TextBox = Inner(d)
-            Dim typed = Function(keys As String) As String
-                            box.Text = ""
-                            TypeText(box, keys)
-                            Return box.Text
-                        End Function
-            Assert.Equal("2024/03/05", typed("20240305"))
-            Assert.Equal("2024/07/", typed("20247"))
-            Assert.Equal("2005/", typed("5/"))
+            Assert.Equal("2024/03/05", TypedInto(box, "20240305"))
+            Assert.Equal("2024/07/", TypedInto(box, "20247"))
+            Assert.Equal("2005/", TypedInto(box, "5/"))
             Assert.Equal("", TipOf(d))
-            typed("20240231")
+            TypedInto(box, "20240231")
             Assert.Equal("no such day", TipOf(d))
             ' Day-first dates have no typing rules: digits and the separator go in as typed, up to the stencil's length.
             d.DateTimeFormat = Stencils.DDMMYYYY
-            Assert.Equal("5/3/2024", typed("5/3/2024"))
-            Assert.Equal("1/1/2024/5", typed("1/1/2024/55"))
-            Assert.Equal("05", typed("0x5"))
+            Assert.Equal("5/3/2024", TypedInto(box, "5/3/2024"))
+            Assert.Equal("1/1/2024/5", TypedInto(box, "1/1/2024/55"))
+            Assert.Equal("05", TypedInto(box, "0x5"))
             Assert.Equal("Only digits and / are allowed in a date", TipOf(d))
         End Using
     End Sub
@@ -87,35 +76,30 @@ Public Class DateTimeBoxTests
         Dim other As New TextBox
         Using f = ShowOnForm(d, other)
             Dim box As TextBox = Inner(d)
-            Dim leave = Sub(text As String)
-                            box.Focus()
-                            box.Text = text
-                            other.Focus()
-                        End Sub
-            leave("31/13/2024")
+            LeaveWith(box, "31/13/2024", other)
             Assert.Equal("which month?", TipOf(d))
             Assert.Equal(Color.Pink, box.BackColor)
-            leave("05/03/2024")
+            LeaveWith(box, "05/03/2024", other)
             Assert.Equal(New DateTime(2024, 3, 5), d.DateTimeValue)
             Assert.Equal("05/03/2024", box.Text)
             Assert.Equal("", TipOf(d))
             Assert.NotEqual(Color.Pink, box.BackColor)
             d.notEmptyOnly = True
-            leave("")
+            LeaveWith(box, "", other)
             Assert.Equal(Color.Pink, box.BackColor)
             Assert.Equal(New DateTime(2024, 3, 5), d.DateTimeValue)
             d.DefaultValue = "01/01/2020"
-            leave("")
+            LeaveWith(box, "", other)
             Assert.Equal(New DateTime(2020, 1, 1), d.DateTimeValue)
             Assert.Equal("01/01/2020", box.Text)
 
             d.DelimiterChar = ":"
             d.DateTimeFormat = Stencils.HHMM24
-            leave("12:75")
+            LeaveWith(box, "12:75", other)
             Assert.Equal("which minute?", TipOf(d))
             d.DateTimeFormat = Stencils.HHMM12
             AmPm(d).Text = "PM"
-            leave("01:05")
+            LeaveWith(box, "01:05", other)
             Assert.Equal(New TimeSpan(13, 5, 0), d.DateTimeValue.TimeOfDay)
             Assert.Equal("01:05", box.Text)
         End Using
@@ -128,9 +112,7 @@ Public Class DateTimeBoxTests
             Dim box As TextBox = Inner(d)
             Dim fault = Function(format As Stencils, text As String) As String
                             d.DateTimeFormat = format
-                            box.Focus()
-                            box.Text = text
-                            other.Focus()
+                            LeaveWith(box, text, other)
                             Return TipOf(d)
                         End Function
             Dim invalidDay As String = "This day does not exist in that month"

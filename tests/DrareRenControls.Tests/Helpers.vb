@@ -26,6 +26,20 @@ Module Helpers
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
     End Sub
 
+    ' Types into an emptied box and returns what it then shows.
+    Function TypedInto(ByVal box As TextBox, ByVal keys As String) As String
+        box.Text = ""
+        TypeText(box, keys)
+        Return box.Text
+    End Function
+
+    ' Gives the box a text, as if typed, and moves the focus on to another control.
+    Sub LeaveWith(ByVal box As TextBox, ByVal text As String, ByVal other As Control)
+        box.Focus()
+        box.Text = text
+        other.Focus()
+    End Sub
+
     Function ShowOnForm(ByVal ParamArray controls() As Control) As Form
         UseUSCulture()
         Dim f As New Form
