@@ -42,6 +42,8 @@ Public Class MainForm
     End Sub
 
     Private Sub OkButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OkButton.Click
+        ' Alt+O and Enter click without moving the focus; taking it leaves the box being typed in, so its text is taken.
+        OkButton.Focus()
         ValuesLabel.Text = TimeBox.DateTimeValue & vbCrLf & DateBox.DateTimeValue & vbCrLf & YearFirstBox.DateTimeValue
     End Sub
 
