@@ -4,6 +4,7 @@ Imports System.Threading
 Module Helpers
 
     Public Const WM_CHAR As Integer = &H102
+    Public Const WM_SYSCHAR As Integer = &H106
 
     ' Calls a protected member of a control, as Windows Forms does.
     Function CallProtected(ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
@@ -19,6 +20,11 @@ Module Helpers
         For Each ch As Char In text
             Send(c, WM_CHAR, AscW(ch))
         Next
+    End Sub
+
+    ' Presses Alt with the key while the control has the focus: the form looks for the mnemonic.
+    Sub PressAlt(ByVal c As Control, ByVal ch As Char)
+        c.PreProcessMessage(Message.Create(c.Handle, WM_SYSCHAR, New IntPtr(AscW(ch)), IntPtr.Zero))
     End Sub
 
     ' The controls read month names and the PM marker from the current culture.

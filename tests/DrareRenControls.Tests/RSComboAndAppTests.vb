@@ -29,9 +29,10 @@ Public Class RSComboAndAppTests
             Assert.Equal("1:05:00 PM" & vbCrLf & "3/5/2024" & vbCrLf & "12/31/2024", label.Text)
 
             ' Alt+O clicks OK without a mouse; the text typed in the focused box is still taken.
-            Inner(boxes(2)).Focus()
-            TypeText(Inner(boxes(2)), "20251224")
-            Inner(boxes(2)).PreProcessMessage(Message.Create(Inner(boxes(2)).Handle, &H106, New IntPtr(AscW("o"c)), IntPtr.Zero))   ' WM_SYSCHAR
+            Dim typedIn As TextBox = Inner(boxes(2))
+            typedIn.Focus()
+            TypeText(typedIn, "20251224")
+            PressAlt(typedIn, "o"c)
             Assert.Equal("1:05:00 PM" & vbCrLf & "3/5/2024" & vbCrLf & "12/24/2025", label.Text)
         End Using
     End Sub

@@ -2,7 +2,6 @@ Public Class XPButtonTests
 
     Private Const WM_LBUTTONDOWN As Integer = &H201
     Private Const WM_LBUTTONUP As Integer = &H202
-    Private Const WM_SYSCHAR As Integer = &H106
 
     ' Repaints the button on its form and reads the left edge strip off the screen.
     Private Function EdgeColor(ByVal b As XPButton) As Color
@@ -47,11 +46,11 @@ Public Class XPButtonTests
             b.PerformClick()
             Assert.Equal(2, clicks)
             other.Focus()
-            other.PreProcessMessage(Message.Create(other.Handle, WM_SYSCHAR, New IntPtr(AscW("o"c)), IntPtr.Zero))
+            PressAlt(other, "o"c)
             Assert.Equal(3, clicks)
             b.Enabled = False
             b.PerformClick()
-            other.PreProcessMessage(Message.Create(other.Handle, WM_SYSCHAR, New IntPtr(AscW("o"c)), IntPtr.Zero))
+            PressAlt(other, "o"c)
             Assert.Equal(3, clicks)
         End Using
     End Sub
