@@ -22,8 +22,7 @@ Partial Public Class DateTimeBox
                 Or m_Stencil = Stencils.HHMM24 _
                 Or m_Stencil = Stencils.HHMMSS12 _
                 Or m_Stencil = Stencils.HHMMSS24 Then
-                    ' The short time text is used only to find the "PM" marker for the 12-hour
-                    ' stencils further down.
+                    ' The short time text is not shown: the stencils below build the time text.
                     m_DateTimeString = dt.ToShortTimeString()
                 Else
                     m_DateTimeString = dt.ToShortDateString()
@@ -51,27 +50,26 @@ Partial Public Class DateTimeBox
                             ' The year is not padded, so year 987 gives "987/01/02".
                             m_DateTimeString = CStr(dt.Year) & m_Delimiter & CStr(dt.Month).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Day).PadLeft(2, "0"c)
                         Case Stencils.HHMM12
-                            ' This works only when the current culture's short time text contains
-                            ' "PM". Otherwise the AM branch runs.
-                            If InStr(m_DateTimeString, "PM") > 0 Then
+                            ' Hours from 12 on are PM, whatever clock the culture's short time uses.
+                            If dt.Hour >= 12 Then
                                 AMPM.Text = "PM"
                                 ' Afternoon hours drop by 12, so 13:05 gives "01:05" and 12:30
                                 ' stays "12:30".
                                 m_DateTimeString = CStr(dt.Hour - IIf(dt.Hour > 12, 12, 0)).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Minute).PadLeft(2, "0"c)
                             Else
                                 AMPM.Text = "AM"
-                                ' The hour is used as is, so 00:15 gives "00:15".
-                                m_DateTimeString = CStr(dt.Hour).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Minute).PadLeft(2, "0"c)
+                                ' Midnight's hour shows as 12, so 00:15 gives "12:15".
+                                m_DateTimeString = CStr(IIf(dt.Hour = 0, 12, dt.Hour)).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Minute).PadLeft(2, "0"c)
                             End If
                         Case Stencils.HHMM24
                             m_DateTimeString = CStr(dt.Hour).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Minute).PadLeft(2, "0"c)
                         Case Stencils.HHMMSS12
-                            If InStr(m_DateTimeString, "PM") > 0 Then
+                            If dt.Hour >= 12 Then
                                 AMPM.Text = "PM"
                                 m_DateTimeString = CStr(dt.Hour - IIf(dt.Hour > 12, 12, 0)).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Minute).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Second).PadLeft(2, "0"c)
                             Else
                                 AMPM.Text = "AM"
-                                m_DateTimeString = CStr(dt.Hour).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Minute).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Second).PadLeft(2, "0"c)
+                                m_DateTimeString = CStr(IIf(dt.Hour = 0, 12, dt.Hour)).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Minute).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Second).PadLeft(2, "0"c)
                             End If
                         Case Stencils.HHMMSS24
                             m_DateTimeString = CStr(dt.Hour).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Minute).PadLeft(2, "0"c) & m_Delimiter & CStr(dt.Second).PadLeft(2, "0"c)

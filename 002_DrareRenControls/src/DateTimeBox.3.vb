@@ -309,9 +309,9 @@ Partial Public Class DateTimeBox
                                         e.Handled = True
                                     ElseIf What.Position = 2 Then
                                         ' A day starting with 4-9 is padded, so "2024-01-5"
-                                        ' becomes "2024-01-05".
+                                        ' becomes "2024-01-05" and "2024-1-5" "2024-1-05".
                                         If CInt(Mid(segment, 1, 1)) > 3 Then
-                                            Dim dayValue As TextValue = MakeTextValue(Text.Insert(8, "0"))
+                                            Dim dayValue As TextValue = MakeTextValue(Text.Insert(sepIndex + 1, "0"))
                                             Text = dayValue.Value.Insert(8, "")
                                             What.Position += 1
                                         End If

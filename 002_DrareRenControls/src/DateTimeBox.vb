@@ -123,9 +123,8 @@ Partial Public Class DateTimeBox
                 .SelectedDate = DateTimeValue
                 ' The call is modal and blocks here until the calendar form closes.
                 .ShowDialog()
-                ' The pressed state and the gif2 image are undone only after ShowDialog
-                ' returns. An exception before this point is swallowed below and skips the
-                ' reset.
+                ' The pressed state and the gif2 image are undone once ShowDialog returns,
+                ' or below when an exception is swallowed.
                 BTN.Clicked = False
                 BTN.Image = im.StringImage(im.gif0)
                 ' DialogResult is not checked, so the calendar's SelectedDate is written back
@@ -136,8 +135,11 @@ Partial Public Class DateTimeBox
                 box.SelectAll()
                 box.Focus()
             End With
+            ' A form shown with ShowDialog is not released by closing it.
+            f.Dispose()
         Catch ex As Exception
-
+            BTN.Clicked = False
+            BTN.Image = im.StringImage(im.gif0)
         End Try
     End Sub
 #End Region

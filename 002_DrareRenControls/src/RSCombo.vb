@@ -11,6 +11,7 @@ Public Class RSCombo
     Protected Overrides Function ProcessKeyMessage(ByRef m As System.Windows.Forms.Message) As Boolean
         ' WParam holds the virtual-key code of each key message.
         PreProcessKey = m.WParam.ToInt32()
+        Return MyBase.ProcessKeyMessage(m)
     End Function
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)

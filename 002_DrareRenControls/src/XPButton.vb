@@ -159,6 +159,9 @@ Public Class XPButton
     End Property
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            ReleaseBrushesPens()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
@@ -187,12 +190,12 @@ Public Class XPButton
     ''' Focus changes how the image is drawn, so entering or leaving needs a repaint.
     ''' </summary>
     Protected Overrides Sub OnEnter(ByVal e As System.EventArgs)
-        Invalidate(Bounds)
+        Invalidate()
         MyBase.OnEnter(e)
     End Sub
 
     Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
-        Invalidate(Bounds)
+        Invalidate()
         MyBase.OnLeave(e)
     End Sub
 
@@ -288,7 +291,7 @@ Public Class XPButton
             ' Painting order matters: background first, then the state layer, then border and
             ' corners, then the UN squares, then image and text. Each step overdraws the one
             ' before.
-            e.Graphics.FillRectangle(Me.WC1, Me.Left, Me.Top, w, h)
+            e.Graphics.FillRectangle(Me.WC1, 0, 0, w, h)
             Select Case ButtonState
                 Case States.Normal
 
@@ -373,6 +376,7 @@ Public Class XPButton
 
                     e.Graphics.DrawImage(Image, r, 0, 0, Image.Width, Image.Height, _
                                 GraphicsUnit.Pixel, ia)
+                    ia.Dispose()
 
                 End If
             End If
@@ -381,6 +385,7 @@ Public Class XPButton
             e.Graphics.DrawString(Text, Font, brushText, tp.X, tp.Y)
 
         End If
+        brushText.Dispose()
 
     End Sub
 
@@ -492,6 +497,7 @@ Public Class XPButton
         myGraphicsPath.AddLines(x)
         myGraphicsPath.CloseFigure()
         Me.Region = New System.Drawing.Region(myGraphicsPath)
+        myGraphicsPath.Dispose()
 
         Me.BackColor = System.Drawing.Color.FromKnownColor(KnownColor.Transparent)
 
@@ -523,7 +529,7 @@ Public Class XPButton
         ' Rebuilds the corner rectangles, clip region and size-dependent brushes for the new size
         ' before repainting.
         Me.OnParentChanged(e)
-        Me.Invalidate(Me.Bounds)
+        Me.Invalidate()
         MyBase.OnResize(e)
     End Sub
 
@@ -539,10 +545,9 @@ Public Class XPButton
     End Function
 
     Protected Overrides Function ProcessKeyMessage(ByRef m As System.Windows.Forms.Message) As Boolean
-        ' Stores the key code of the last key message. Nothing converts to False here, so the
-        ' message counts as unhandled.
+        ' Stores the key code of the last key message, then raises the key events as usual.
         Me.PreProcessKey = m.WParam.ToInt32
-        Return Nothing
+        Return MyBase.ProcessKeyMessage(m)
     End Function
 
     ''' <summary>
@@ -554,6 +559,8 @@ Public Class XPButton
         Dim h As Integer = Me.Height
 
         Dim ci As New ColorInterface()
+        ' The brushes and pens of the last size are released before they are replaced.
+        ReleaseBrushesPens()
 
         WC1 = ci.Brush00(New System.Drawing.Rectangle(0, 0, w, h))
         WC3 = ci.Brush02(New System.Drawing.Rectangle(2, 3, w - 4, h - 7))
@@ -598,6 +605,13 @@ Public Class XPButton
         p21 = ci.Pen21()
         p22 = ci.Pen22()
 
+    End Sub
+
+    Private Sub ReleaseBrushesPens()
+        For Each old As IDisposable In New IDisposable() {WC1, WC2, WC3, WC4, WC5, BB1, BB4, BB5, _
+                p1, p2, p3, p4, p5, p6, p7, p8, p9, p10, p11, p12, p13, p14, p15, p16, p17, p18, p19, p20, p21, p22, p23, p24}
+            If old IsNot Nothing Then old.Dispose()
+        Next
     End Sub
 
 #Region "DialogResult, NotifyDefault and PerformClick methods implementation for IButtonControl interface (how class XPButton can replace buttons on forms)"

@@ -107,7 +107,7 @@
             End If
 
             dtpYear = Year(Me.SelectedDate)
-            dtpMonth = MonthName(Month(Me.SelectedDate))
+            dtpMonth = Me.cboMonth.Items(Month(Me.SelectedDate) - 1)
 
             ' Selecting an index fires the change handler, which renders the month. dtpMonth
             ' must already be set at this point. Years outside 1900 to 2200 leave no
@@ -119,8 +119,7 @@
             Next
 
             For i As Integer = 0 To Me.cboMonth.Items.Count - 1
-                ' This match relies on MonthName returning the same text as the cboMonth
-                ' items.
+                ' dtpMonth is taken from the items, so the match holds in any culture.
                 If Me.cboMonth.Items(i) = dtpMonth Then
                     Me.cboMonth.SelectedIndex = i
                 End If
@@ -133,7 +132,7 @@
     Private Sub lblBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' The date is parsed from the text "month day year". The day comes from the clicked
         ' label.
-        Me.SelectedDate = Me.cboMonth.SelectedItem + " " + sender.Text + " " + Me.cboYear.SelectedItem
+        Me.SelectedDate = Date.Parse(Me.cboMonth.SelectedItem + " " + sender.Text + " " + Me.cboYear.SelectedItem, Globalization.CultureInfo.InvariantCulture)
         Me.Close()
     End Sub
 
@@ -147,7 +146,7 @@
 
         ' Weekday with Sunday first gives 1 to 7, so this is a 0-based column. A month
         ' starting on Wednesday gives 4 - 1 = 3, so day 1 goes in btn3.
-        intDay = Weekday(CDate(month & " " & WDAY_MIN & ", " & year) _
+        intDay = Weekday(Date.Parse(month & " " & WDAY_MIN & ", " & year, Globalization.CultureInfo.InvariantCulture) _
                     , FirstDayOfWeek.Sunday) - 1
     End Sub
 
@@ -231,7 +230,7 @@
                         ' hidden this cell.
                         ctl.Visible = True
                         If (Me.SelectedDate.Day = i And _
-                            MonthName(Month(Me.SelectedDate)) = Me.cboMonth.Text And _
+                            Me.cboMonth.Items(Month(Me.SelectedDate) - 1) = Me.cboMonth.Text And _
                             CStr(Year(Me.SelectedDate)) = Me.cboYear.Text) Then
                             ctl.ForeColor = System.Drawing.Color.Brown
                             ctl.BackColor = System.Drawing.Color.Lavender

@@ -28,6 +28,17 @@ Public Class CalendarTests
             year.SelectedItem = "2100"
             Assert.Equal(28, LastDay(cal))
         End Using
+
+        ' The calendar's month names are its own, whatever the culture.
+        UseGermanCulture()
+        Using cal As New frmCalendar With {.SelectedDate = New DateTime(2024, 3, 5)}
+            cal.Show()
+            Assert.Equal("1", cal.Controls("btn5").Text)
+            Assert.Equal(Color.Brown, cal.Controls("btn9").ForeColor)
+            CallProtected(cal.Controls("btn24"), "OnClick", EventArgs.Empty)
+            Assert.Equal(New DateTime(2024, 3, 20), cal.SelectedDate)
+        End Using
+        UseUSCulture()
     End Sub
 
     <Fact> Public Sub TodayAndClearSetTheDateAndClose()

@@ -19,6 +19,10 @@ Public Class DateTimeBoxTests
         Assert.Equal("01:05:09", shown(Stencils.HHMMSS12, moment))
         Assert.Equal("PM", AmPm(d).Text)
         Assert.True(AmPm(d).Visible)
+        ' The 12-hour stencils find PM under a 24-hour culture too.
+        UseGermanCulture()
+        Assert.Equal("01:05", shown(Stencils.HHMM12, moment))
+        UseUSCulture()
     End Sub
 
     <Fact> Public Sub AppearanceReachesTheInnerBoxAndLabelOnLoad()
@@ -58,6 +62,7 @@ Public Class DateTimeBoxTests
             Dim box As TextBox = Inner(d)
             Assert.Equal("2024/03/05", TypedInto(box, "20240305"))
             Assert.Equal("2024/07/", TypedInto(box, "20247"))
+            Assert.Equal("2024/1/05", TypedInto(box, "20241/5"))
             Assert.Equal("2005/", TypedInto(box, "5/"))
             Assert.Equal("", TipOf(d))
             TypedInto(box, "20240231")

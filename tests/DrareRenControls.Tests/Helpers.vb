@@ -32,6 +32,11 @@ Module Helpers
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
     End Sub
 
+    ' A culture with other month names and a 24-hour clock.
+    Sub UseGermanCulture()
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+    End Sub
+
     ' Types into an emptied box and returns what it then shows.
     Function TypedInto(ByVal box As TextBox, ByVal keys As String) As String
         box.Text = ""

@@ -2,9 +2,12 @@ Public Class RSComboAndAppTests
 
     <Fact> Public Sub KeyDownIsKeptAndKeyUpNeverReachesTheComboBox()
         Dim c As New RSCombo
+        Dim pressed As New List(Of Keys)
+        AddHandler c.KeyDown, Sub(s, e) pressed.Add(e.KeyCode)
         Using f = ShowOnForm(c)
             Send(c, &H100, Keys.A)   ' WM_KEYDOWN
             Assert.Equal(Keys.A, c.PreProcessKey)
+            Assert.Equal(Keys.A, pressed.Single())
             Send(c, &H101, Keys.B)   ' WM_KEYUP
             Assert.Equal(Keys.A, c.PreProcessKey)
         End Using

@@ -2,6 +2,7 @@ Public Class XPButtonTests
 
     Private Const WM_LBUTTONDOWN As Integer = &H201
     Private Const WM_LBUTTONUP As Integer = &H202
+    Private Const WM_KEYDOWN As Integer = &H100
 
     ' Repaints the button on its form and reads the left edge strip off the screen.
     Private Function EdgeColor(ByVal b As XPButton) As Color
@@ -47,6 +48,13 @@ Public Class XPButtonTests
             Assert.Equal(2, clicks)
             other.Focus()
             PressAlt(other, "o"c)
+            Assert.Equal(3, clicks)
+            ' Enter raises KeyDown and draws the button pressed, which takes the focus, but does not click.
+            Dim pressed As New List(Of Keys)
+            AddHandler b.KeyDown, Sub(s, e) pressed.Add(e.KeyCode)
+            Send(b, WM_KEYDOWN, Keys.Enter)
+            Assert.Equal(Keys.Enter, pressed.Single())
+            Assert.True(b.Focused)
             Assert.Equal(3, clicks)
             b.Enabled = False
             b.PerformClick()
