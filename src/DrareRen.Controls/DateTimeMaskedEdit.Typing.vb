@@ -21,15 +21,15 @@ Partial Public Class DateTimeBox
 
         Private stencil As Stencils
         Private strSeparatorCharacter As String
-        Public errordateformat As String
-        Public errortimeformat As String
+        Public ErrMessageNumericOnly As String
+        Public ErrMessageRightDay As String
         ''' <summary>
-        ''' IsSelected.Position holds the one-based place in the current segment and What.Position
-        ''' the segment index. Both are recomputed at the start of each key.
+        ''' Place.Position holds the one-based place in the current segment and
+        ''' CurrentSegment.Position the segment index. Both are recomputed at the start of each key.
         ''' </summary>
-        Private IsSelected As EditState
-        Private What As EditState
-        Private Here As Integer
+        Private Place As EditState
+        Private CurrentSegment As EditState
+        Private FullLength As Integer
         Private ToolTip1 As ToolTip
 
         ''' <summary>
@@ -44,14 +44,14 @@ Partial Public Class DateTimeBox
             ' be typed: the caret minus the last separator before it. With "12:3" and the caret at
             ' the end this is 4 - 2 = 2. With no separator it is caret + 1, so 1 means the segment
             ' is still empty.
-            IsSelected.Position = Me.SelectionStart - Text.Substring(0, Me.SelectionStart).LastIndexOf(strSeparatorCharacter)
-            What.Position = 0
-            What.BackColor = Me.BackColor
-            What.ForeColor = Me.ForeColor
-            What.IsActive = True
-            What.TextLength = textLength
-            What.SeparatorIndex = sepIndex
-            What.IsEditing = True
+            Place.Position = Me.SelectionStart - Text.Substring(0, Me.SelectionStart).LastIndexOf(strSeparatorCharacter)
+            CurrentSegment.Position = 0
+            CurrentSegment.BackColor = Me.BackColor
+            CurrentSegment.ForeColor = Me.ForeColor
+            CurrentSegment.IsActive = True
+            CurrentSegment.TextLength = textLength
+            CurrentSegment.SeparatorIndex = sepIndex
+            CurrentSegment.IsEditing = True
             Dim beforeCaret As String = Mid(Text, 1, Me.SelectionStart)
             startPos = 1
             found = 0
@@ -60,7 +60,7 @@ Partial Public Class DateTimeBox
             Do
                 found = InStr(Mid(beforeCaret, startPos), strSeparatorCharacter)
                 If found > 0 Then
-                    What.Position += 1
+                    CurrentSegment.Position += 1
                     startPos += found
                 Else
                     Exit Do
@@ -70,19 +70,19 @@ Partial Public Class DateTimeBox
             ' flip keeps the text.
             If Me.SelectedText = Text And Not Char.IsLetter(e.KeyChar) Then
                 sepIndex = -1
-                IsSelected.Position = 0
-                What.Position = 0
+                Place.Position = 0
+                CurrentSegment.Position = 0
                 Text = ""
                 textLength = 0
             End If
             If Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ChrW(8) Then
                 If e.KeyChar <> ChrW(8) Then
                     If CStr(e.KeyChar) <> strSeparatorCharacter Then
-                        ' Once the text has Here characters the digit is dropped. In 12-hour
+                        ' Once the text has FullLength characters the digit is dropped. In 12-hour
                         ' stencils, a second digit in a segment past the hours flips AM/PM
                         ' instead.
-                        If textLength >= Here And Not (Me.SelectedText = Text) Then
-                            If sepIndex > 1 And IsSelected.Position = 2 And (stencil = Stencils.HHMM12 Or stencil = Stencils.HHMMSS12) Then
+                        If textLength >= FullLength And Not (Me.SelectedText = Text) Then
+                            If sepIndex > 1 And Place.Position = 2 And (stencil = Stencils.HHMM12 Or stencil = Stencils.HHMMSS12) Then
                                 Dim parentBox As DateTimeBox = CType(Me.Parent, DateTimeBox)
                                 parentBox.AMPM.Text = CStr(IIf(parentBox.AMPM.Text = "AM", "PM", "AM"))
                             End If
@@ -92,18 +92,18 @@ Partial Public Class DateTimeBox
                         If Me.SelectionStart = textLength Then
                             ' A third digit in an hour or minute segment first closes that
                             ' segment, so "123" reads as "12:3".
-                            If IsSelected.Position = 3 And What.Position < 2 AndAlso CStr(e.KeyChar) <> strSeparatorCharacter Then
-                                What.Position += 1
+                            If Place.Position = 3 And CurrentSegment.Position < 2 AndAlso CStr(e.KeyChar) <> strSeparatorCharacter Then
+                                CurrentSegment.Position += 1
                                 Me.AppendText(strSeparatorCharacter)
                             End If
                             ToolTip1.SetToolTip(Me, "")
                             ' And binds tighter than Or, so this runs for the second digit of any
                             ' segment, or for a first hour digit above 2.
-                            If IsSelected.Position = 2 Or CInt(e.KeyChar.ToString()) > 2 And What.Position = 0 Then
+                            If Place.Position = 2 Or CInt(e.KeyChar.ToString()) > 2 And CurrentSegment.Position = 0 Then
                                 Dim segment As String = CStr(IIf(sepIndex = -1, e.KeyChar.ToString(), Text.Substring(sepIndex + 1) & e.KeyChar.ToString()))
-                                If What.Position < 2 Then
+                                If CurrentSegment.Position < 2 Then
                                     If Me.SelectionStart = textLength Then
-                                        If IsSelected.Position = 1 Then
+                                        If Place.Position = 1 Then
                                             Me.AppendText("0")
                                         End If
                                         Me.AppendText(e.KeyChar.ToString())
@@ -125,7 +125,7 @@ Partial Public Class DateTimeBox
                                             End Try
                                             If CInt(Text) > IIf(stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMM24, 25, 15) And tooBig Then
                                                 Text = padded.Value.Insert(2, strSeparatorCharacter & "0")
-                                                What.Position += 1
+                                                CurrentSegment.Position += 1
                                                 If stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMMSS12 Then
                                                     Me.AppendText(strSeparatorCharacter)
                                                 End If
@@ -136,16 +136,16 @@ Partial Public Class DateTimeBox
                                                 Me.AppendText("")
                                                 Me.SelectionStart = Text.Length
                                             End If
-                                            What.Position += 1
+                                            CurrentSegment.Position += 1
                                         Else
                                             Me.AppendText(strSeparatorCharacter)
-                                            What.Position += 1
+                                            CurrentSegment.Position += 1
                                         End If
                                         ' The digit is already in the text through AppendText or
                                         ' Text, so the key is marked handled to keep it from being
                                         ' typed twice.
                                         e.Handled = True
-                                    ElseIf What.Position = 1 Then
+                                    ElseIf CurrentSegment.Position = 1 Then
                                         ' Minutes above 59 are split by padding the first minute
                                         ' digit and pushing the typed digit past a new separator.
                                         ' The offsets 3 and 5 assume a two-digit hour, so "12:78"
@@ -162,23 +162,23 @@ Partial Public Class DateTimeBox
                                         ElseIf stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMMSS12 Then
                                             Me.AppendText(strSeparatorCharacter)
                                         End If
-                                        What.Position += 1
+                                        CurrentSegment.Position += 1
                                         e.Handled = True
                                     End If
                                 End If
-                            ElseIf IsSelected.Position = 1 And CInt(e.KeyChar.ToString()) > 5 And What.Position < 3 Then
-                                If IsSelected.Position = 1 Then
+                            ElseIf Place.Position = 1 And CInt(e.KeyChar.ToString()) > 5 And CurrentSegment.Position < 3 Then
+                                If Place.Position = 1 Then
                                     Me.AppendText("0")
                                 End If
                                 Me.AppendText(e.KeyChar.ToString())
-                                If What.Position < 2 And (stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMMSS12) Or What.Position < 1 And (stencil = Stencils.HHMM24 Or stencil = Stencils.HHMM12) Then
+                                If CurrentSegment.Position < 2 And (stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMMSS12) Or CurrentSegment.Position < 1 And (stencil = Stencils.HHMM24 Or stencil = Stencils.HHMM12) Then
                                     Me.AppendText(strSeparatorCharacter)
                                 End If
-                                What.Position += 1
+                                CurrentSegment.Position += 1
                                 e.Handled = True
-                            ElseIf What.Position = 2 And (stencil = Stencils.HHMM24 Or stencil = Stencils.HHMM12) Then
+                            ElseIf CurrentSegment.Position = 2 And (stencil = Stencils.HHMM24 Or stencil = Stencils.HHMM12) Then
                                 e.Handled = True
-                            ElseIf IsSelected.Position > 2 Then
+                            ElseIf Place.Position > 2 Then
                                 e.Handled = True
                             End If
                         End If
@@ -186,15 +186,15 @@ Partial Public Class DateTimeBox
                         ' A separator typed into an empty segment first fills it with a single
                         ' "0". After one or more digits the key falls through and is typed as is.
                         Dim current As TextValue = MakeTextValue(CStr(IIf(sepIndex = -1, Text.Substring(sepIndex + 1), Text)))
-                        If IsSelected.Position = 1 Then
+                        If Place.Position = 1 Then
                             Text = current.Value.Insert(sepIndex + 1, "0")
                             Me.AppendText(strSeparatorCharacter)
-                            What.Position += 1
+                            CurrentSegment.Position += 1
                             e.Handled = True
                         End If
                     End If
-                    ' Nothing is typed with the caret at or beyond Here.
-                    If Me.SelectionStart >= Here Then
+                    ' Nothing is typed with the caret at or beyond FullLength.
+                    If Me.SelectionStart >= FullLength Then
                         e.Handled = True
                     End If
                 Else
@@ -202,16 +202,16 @@ Partial Public Class DateTimeBox
                     ' separator at the end means the previous segment becomes current.
                     e.Handled = False
                     If textLength - sepIndex = 1 Then
-                        What.Position -= 1
+                        CurrentSegment.Position -= 1
                         If sepIndex > -1 Then
-                            IsSelected.Position = 2
+                            Place.Position = 2
                         Else
-                            IsSelected.Position -= 1
+                            Place.Position -= 1
                         End If
                     ElseIf sepIndex > -1 Then
-                        IsSelected.Position = textLength - sepIndex - 1
+                        Place.Position = textLength - sepIndex - 1
                     Else
-                        IsSelected.Position = textLength - 1
+                        Place.Position = textLength - 1
                     End If
                 End If
             ElseIf Not Char.IsDigit(e.KeyChar) And (stencil = Stencils.HHMM12 Or stencil = Stencils.HHMMSS12) Then
@@ -220,7 +220,7 @@ Partial Public Class DateTimeBox
                 e.Handled = True
             Else
                 e.Handled = True
-                ShowError(CStr(IIf(errordateformat = "", DefaultMessages.TimeFormatFirst & strSeparatorCharacter & DefaultMessages.TimeFormatLast, errordateformat)))
+                ShowError(CStr(IIf(ErrMessageNumericOnly = "", DefaultMessages.TimeFormatFirst & strSeparatorCharacter & DefaultMessages.TimeFormatLast, ErrMessageNumericOnly)))
             End If
         End Sub
 
@@ -234,21 +234,21 @@ Partial Public Class DateTimeBox
             ' Unlike the time handler, the separator index comes from the whole text, not only the
             ' part before the caret.
             Dim sepIndex As Integer = Text.LastIndexOf(strSeparatorCharacter)
-            IsSelected.Position = Me.SelectionStart - Mid(Text, 1, Me.SelectionStart).LastIndexOf(strSeparatorCharacter)
-            What.Position = 0
-            What.BackColor = Me.BackColor
-            What.ForeColor = Me.ForeColor
-            What.IsActive = True
-            What.TextLength = textLength
-            What.SeparatorIndex = sepIndex
-            What.IsEditing = True
+            Place.Position = Me.SelectionStart - Mid(Text, 1, Me.SelectionStart).LastIndexOf(strSeparatorCharacter)
+            CurrentSegment.Position = 0
+            CurrentSegment.BackColor = Me.BackColor
+            CurrentSegment.ForeColor = Me.ForeColor
+            CurrentSegment.IsActive = True
+            CurrentSegment.TextLength = textLength
+            CurrentSegment.SeparatorIndex = sepIndex
+            CurrentSegment.IsEditing = True
             Dim beforeCaret As String = Mid(Text, 1, Me.SelectionStart)
             startPos = 1
             found = 0
             Do
                 found = InStr(Mid(beforeCaret, startPos), strSeparatorCharacter)
                 If found > 0 Then
-                    What.Position += 1
+                    CurrentSegment.Position += 1
                     startPos += found
                 Else
                     Exit Do
@@ -257,33 +257,33 @@ Partial Public Class DateTimeBox
             ' Any key clears a fully selected text here, letters included.
             If Me.SelectedText = Text Then
                 sepIndex = -1
-                IsSelected.Position = 0
-                What.Position = 0
+                Place.Position = 0
+                CurrentSegment.Position = 0
                 Text = ""
                 textLength = 0
             End If
             If Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ChrW(8) Then
                 If e.KeyChar <> ChrW(8) Then
-                    If textLength >= Here And Not (Me.SelectedText = Text) Then
+                    If textLength >= FullLength And Not (Me.SelectedText = Text) Then
                         e.Handled = True
                     Else
                         If Me.SelectionStart = textLength Then
                             If CStr(e.KeyChar) <> strSeparatorCharacter Then
                                 ' A fifth year digit or a third month digit first closes its
                                 ' segment, so "2024" followed by 7 starts the month.
-                                If (IsSelected.Position = 5 And What.Position < 1 Or IsSelected.Position = 3 And What.Position = 1) AndAlso CStr(e.KeyChar) <> strSeparatorCharacter Then
-                                    What.Position += 1
+                                If (Place.Position = 5 And CurrentSegment.Position < 1 Or Place.Position = 3 And CurrentSegment.Position = 1) AndAlso CStr(e.KeyChar) <> strSeparatorCharacter Then
+                                    CurrentSegment.Position += 1
                                     Me.AppendText(strSeparatorCharacter)
                                 End If
                                 ToolTip1.SetToolTip(Me, "")
-                                If (IsSelected.Position = 2 Or CInt(e.KeyChar.ToString()) > 1) And (What.Position = 1 Or What.Position = 2) Then
+                                If (Place.Position = 2 Or CInt(e.KeyChar.ToString()) > 1) And (CurrentSegment.Position = 1 Or CurrentSegment.Position = 2) Then
                                     Dim segment As String = CStr(IIf(sepIndex = -1, e.KeyChar.ToString(), Text.Substring(sepIndex + 1) & e.KeyChar.ToString()))
                                     ' A month digit above 1 is padded: "2024" followed by 7 gives
                                     ' "2024-07", and the month is then closed with a separator.
-                                    If (IsSelected.Position = 1 Or IsSelected.Position = 5) And What.Position < 2 Then
+                                    If (Place.Position = 1 Or Place.Position = 5) And CurrentSegment.Position < 2 Then
                                         Me.AppendText("0")
                                         Me.AppendText(e.KeyChar.ToString())
-                                    ElseIf IsSelected.Position < 3 Then
+                                    ElseIf Place.Position < 3 Then
                                         Me.AppendText(e.KeyChar.ToString())
                                     End If
                                     If sepIndex < 0 Or sepIndex = 4 Then
@@ -294,82 +294,82 @@ Partial Public Class DateTimeBox
                                             Dim monthValue As TextValue = MakeTextValue(Text.Insert(5, "0"))
                                             If CInt(segment.Substring(1, 1)) > 3 Then
                                                 Text = monthValue.Value.Insert(7, strSeparatorCharacter & "0")
-                                                What.Position += 1
+                                                CurrentSegment.Position += 1
                                                 Me.AppendText("")
                                             Else
                                                 Text = monthValue.Value.Insert(7, strSeparatorCharacter)
-                                                What.Position += 1
+                                                CurrentSegment.Position += 1
                                                 Me.AppendText("")
                                             End If
                                             Me.SelectionStart = Text.Length
                                         Else
                                             Me.AppendText(strSeparatorCharacter)
-                                            What.Position += 1
+                                            CurrentSegment.Position += 1
                                         End If
                                         e.Handled = True
-                                    ElseIf What.Position = 2 Then
+                                    ElseIf CurrentSegment.Position = 2 Then
                                         ' A day starting with 4-9 is padded, so "2024-01-5"
                                         ' becomes "2024-01-05" and "2024-1-5" "2024-1-05".
                                         If CInt(Mid(segment, 1, 1)) > 3 Then
                                             Dim dayValue As TextValue = MakeTextValue(Text.Insert(sepIndex + 1, "0"))
                                             Text = dayValue.Value.Insert(8, "")
-                                            What.Position += 1
+                                            CurrentSegment.Position += 1
                                         End If
                                         ' The day is checked with the typed digit already counted.
                                         ' The month is read from characters 5-6 with any separator
                                         ' dropped, so "2024-2-" gives month 2.
                                         If Not IsValidDay(CInt(Replace(Text.Substring(5, 2), strSeparatorCharacter, "")), CInt(segment), -1) Then
-                                            ShowError(CStr(IIf(errortimeformat = "", DefaultMessages.InvalidDate, errortimeformat)))
-                                        ElseIf IsSelected.Position = 2 Then
-                                            What.Position += 1
+                                            ShowError(CStr(IIf(ErrMessageRightDay = "", DefaultMessages.InvalidDate, ErrMessageRightDay)))
+                                        ElseIf Place.Position = 2 Then
+                                            CurrentSegment.Position += 1
                                         End If
                                         e.Handled = True
                                     Else
                                         Me.AppendText(strSeparatorCharacter)
-                                        What.Position += 1
+                                        CurrentSegment.Position += 1
                                         e.Handled = True
                                     End If
-                                ElseIf IsSelected.Position = 1 And CInt(e.KeyChar.ToString()) > 1 And (What.Position = 1 Or What.Position = 2) Then
-                                    If IsSelected.Position = 1 Then
+                                ElseIf Place.Position = 1 And CInt(e.KeyChar.ToString()) > 1 And (CurrentSegment.Position = 1 Or CurrentSegment.Position = 2) Then
+                                    If Place.Position = 1 Then
                                         Me.AppendText("0")
                                     End If
                                     Me.AppendText(e.KeyChar.ToString())
-                                    If What.Position < 2 Then
+                                    If CurrentSegment.Position < 2 Then
                                         Me.AppendText(strSeparatorCharacter)
-                                        What.Position += 1
+                                        CurrentSegment.Position += 1
                                     End If
                                     e.Handled = True
-                                ElseIf IsSelected.Position > 2 And What.Position = 3 Then
+                                ElseIf Place.Position > 2 And CurrentSegment.Position = 3 Then
                                     e.Handled = True
-                                ElseIf IsSelected.Position = 1 And What.Position = 3 Then
+                                ElseIf Place.Position = 1 And CurrentSegment.Position = 3 Then
                                     If CInt(e.KeyChar.ToString()) > 3 Then
                                         Me.AppendText("0")
                                         Me.AppendText(e.KeyChar.ToString())
                                         e.Handled = True
                                     End If
                                 End If
-                            ElseIf What.Position = 0 And IsSelected.Position > 1 And IsSelected.Position < 5 Then
+                            ElseIf CurrentSegment.Position = 0 And Place.Position > 1 And Place.Position < 5 Then
                                 Dim yearValue As TextValue = MakeTextValue(CStr(IIf(sepIndex = -1, Text.Substring(sepIndex + 1), Text)))
-                                If IsSelected.Position = 2 Then
+                                If Place.Position = 2 Then
                                     Text = yearValue.Value.Insert(sepIndex + 1, DefaultMessages.CenturyPrefix)
-                                ElseIf IsSelected.Position = 3 Then
+                                ElseIf Place.Position = 3 Then
                                     Text = yearValue.Value.Insert(sepIndex + 1, CStr(IIf(CInt(yearValue.Value) > 29, "19", "20")))
-                                ElseIf IsSelected.Position = 4 Then
+                                ElseIf Place.Position = 4 Then
                                     Text = yearValue.Value.Insert(sepIndex + 1, CStr(IIf(CInt(yearValue.Value) > 300, "1", "2")))
                                 End If
                                 Me.AppendText(strSeparatorCharacter)
-                                What.Position += 1
+                                CurrentSegment.Position += 1
                                 e.Handled = True
                             End If
                         End If
-                        If Me.SelectionStart >= Here Then
+                        If Me.SelectionStart >= FullLength Then
                             e.Handled = True
                         End If
                     End If
                 End If
             Else
                 e.Handled = True
-                ShowError(CStr(IIf(errordateformat = "", DefaultMessages.DateFormatFirst & strSeparatorCharacter & DefaultMessages.DateFormatLast, errordateformat)))
+                ShowError(CStr(IIf(ErrMessageNumericOnly = "", DefaultMessages.DateFormatFirst & strSeparatorCharacter & DefaultMessages.DateFormatLast, ErrMessageNumericOnly)))
             End If
         End Sub
 

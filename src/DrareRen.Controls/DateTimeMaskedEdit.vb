@@ -16,38 +16,26 @@ Partial Public Class DateTimeBox
         End Sub
 
         ''' <summary>
-        ''' Here and MaxLength take the length of a full text of the stencil.
+        ''' FullLength and MaxLength take the length of a full text of the stencil.
         ''' </summary>
         Public WriteOnly Property DateTimeFormat() As Stencils
             Set(ByVal value As Stencils)
                 stencil = value
                 Select Case stencil
                     Case Stencils.DDMMYYYY, Stencils.MMDDYYYY, Stencils.YYYYMMDD
-                        Here = 10
+                        FullLength = 10
                     Case Stencils.HHMM12, Stencils.HHMM24
-                        Here = 5
+                        FullLength = 5
                     Case Else
-                        Here = 8
+                        FullLength = 8
                 End Select
-                MaxLength = Here
+                MaxLength = FullLength
             End Set
         End Property
 
         Public WriteOnly Property DelimiterChar() As String
             Set(ByVal value As String)
                 strSeparatorCharacter = value
-            End Set
-        End Property
-
-        Public WriteOnly Property ErrMessageNumericOnly() As String
-            Set(ByVal value As String)
-                errordateformat = value
-            End Set
-        End Property
-
-        Public WriteOnly Property ErrMessageRightDay() As String
-            Set(ByVal value As String)
-                errortimeformat = value
             End Set
         End Property
 
@@ -107,7 +95,7 @@ Partial Public Class DateTimeBox
                 Case Else
                     If Not (Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ChrW(8)) Then
                         e.Handled = True
-                        ShowError(MessageOrDefault(errordateformat, DefaultMessages.DateFormatFirst & strSeparatorCharacter & DefaultMessages.DateFormatLast))
+                        ShowError(MessageOrDefault(ErrMessageNumericOnly, DefaultMessages.DateFormatFirst & strSeparatorCharacter & DefaultMessages.DateFormatLast))
                     End If
             End Select
             MyBase.OnKeyPress(e)
@@ -163,7 +151,7 @@ Partial Public Class DateTimeBox
             For Each part As String In parts
                 For Each c As Char In part
                     If Not Char.IsDigit(c) Then
-                        Return MessageOrDefault(errordateformat, IIf(isTime, DefaultMessages.TimeFormatFirst & strSeparatorCharacter & DefaultMessages.TimeFormatLast, _
+                        Return MessageOrDefault(ErrMessageNumericOnly, IIf(isTime, DefaultMessages.TimeFormatFirst & strSeparatorCharacter & DefaultMessages.TimeFormatLast, _
                                                                              DefaultMessages.DateFormatFirst & strSeparatorCharacter & DefaultMessages.DateFormatLast))
                     End If
                 Next
@@ -202,7 +190,7 @@ Partial Public Class DateTimeBox
                     Return MessageOrDefault(ErrMessageMaxMonths, DefaultMessages.MaxMonths)
                 End If
                 If Not IsValidDay(month, day, year) Then
-                    Return MessageOrDefault(errortimeformat, DefaultMessages.InvalidDate)
+                    Return MessageOrDefault(ErrMessageRightDay, DefaultMessages.InvalidDate)
                 End If
                 If year = -1 Or yearLength = 4 And Not yearText Like "[12]*" Then
                     Return MessageOrDefault(ErrMessageYearsStart, DefaultMessages.YearsStart)
