@@ -116,7 +116,7 @@ Partial Public Class DateTimeBox
                                         ' above 5, so it becomes "01:07" and the 7 is taken as
                                         ' minutes.
                                         If (CInt(Text) > IIf(stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMM24, 24, 12) Or CInt(Text.Substring(0, 1)) > IIf(stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMM24, 2, 1)) And (Text.Length < 3) Then
-                                            Dim padded As TextValue = MakeTextValue(Text.Insert(0, "0"))
+                                            Dim padded As String = Text.Insert(0, "0")
                                             Dim tooBig As Boolean
                                             Try
                                                 tooBig = CInt(Text.Substring(1, 1)) > 5
@@ -124,7 +124,7 @@ Partial Public Class DateTimeBox
                                                 tooBig = False
                                             End Try
                                             If CInt(Text) > IIf(stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMM24, 25, 15) And tooBig Then
-                                                Text = padded.Value.Insert(2, strSeparatorCharacter & "0")
+                                                Text = padded.Insert(2, strSeparatorCharacter & "0")
                                                 CurrentSegment.Position += 1
                                                 If stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMMSS12 Then
                                                     Me.AppendText(strSeparatorCharacter)
@@ -132,7 +132,7 @@ Partial Public Class DateTimeBox
                                             Else
                                                 ' Assigning Text moves the caret to the start, so it
                                                 ' is put back at the end.
-                                                Text = padded.Value.Insert(2, strSeparatorCharacter)
+                                                Text = padded.Insert(2, strSeparatorCharacter)
                                                 Me.AppendText("")
                                                 Me.SelectionStart = Text.Length
                                             End If
@@ -151,11 +151,11 @@ Partial Public Class DateTimeBox
                                         ' The offsets 3 and 5 assume a two-digit hour, so "12:78"
                                         ' becomes "12:07:8" in seconds stencils.
                                         If CInt(segment) > 59 Then
-                                            Dim minutes As TextValue = MakeTextValue(Text.Insert(3, "0"))
+                                            Dim minutes As String = Text.Insert(3, "0")
                                             If stencil = Stencils.HHMMSS24 Or stencil = Stencils.HHMMSS12 Then
-                                                Text = minutes.Value.Insert(5, strSeparatorCharacter)
+                                                Text = minutes.Insert(5, strSeparatorCharacter)
                                             ElseIf stencil = Stencils.HHMM24 Or stencil = Stencils.HHMM12 Then
-                                                Text = minutes.Value.Insert(5, "")
+                                                Text = minutes.Insert(5, "")
                                             End If
                                             Me.AppendText("")
                                             Me.SelectionStart = Text.Length
@@ -185,9 +185,9 @@ Partial Public Class DateTimeBox
                     Else
                         ' A separator typed into an empty segment first fills it with a single
                         ' "0". After one or more digits the key falls through and is typed as is.
-                        Dim current As TextValue = MakeTextValue(CStr(IIf(sepIndex = -1, Text.Substring(sepIndex + 1), Text)))
+                        Dim current As String = CStr(IIf(sepIndex = -1, Text.Substring(sepIndex + 1), Text))
                         If Place.Position = 1 Then
-                            Text = current.Value.Insert(sepIndex + 1, "0")
+                            Text = current.Insert(sepIndex + 1, "0")
                             Me.AppendText(strSeparatorCharacter)
                             CurrentSegment.Position += 1
                             e.Handled = True
@@ -291,13 +291,13 @@ Partial Public Class DateTimeBox
                                         ' "2024-01-04", since no day starts with 4-9, and
                                         ' "2024-13" becomes "2024-01-3".
                                         If CInt(segment) > 12 Then
-                                            Dim monthValue As TextValue = MakeTextValue(Text.Insert(5, "0"))
+                                            Dim monthValue As String = Text.Insert(5, "0")
                                             If CInt(segment.Substring(1, 1)) > 3 Then
-                                                Text = monthValue.Value.Insert(7, strSeparatorCharacter & "0")
+                                                Text = monthValue.Insert(7, strSeparatorCharacter & "0")
                                                 CurrentSegment.Position += 1
                                                 Me.AppendText("")
                                             Else
-                                                Text = monthValue.Value.Insert(7, strSeparatorCharacter)
+                                                Text = monthValue.Insert(7, strSeparatorCharacter)
                                                 CurrentSegment.Position += 1
                                                 Me.AppendText("")
                                             End If
@@ -311,8 +311,8 @@ Partial Public Class DateTimeBox
                                         ' A day starting with 4-9 is padded, so "2024-01-5"
                                         ' becomes "2024-01-05" and "2024-1-5" "2024-1-05".
                                         If CInt(Mid(segment, 1, 1)) > 3 Then
-                                            Dim dayValue As TextValue = MakeTextValue(Text.Insert(sepIndex + 1, "0"))
-                                            Text = dayValue.Value.Insert(8, "")
+                                            Dim dayValue As String = Text.Insert(sepIndex + 1, "0")
+                                            Text = dayValue.Insert(8, "")
                                             CurrentSegment.Position += 1
                                         End If
                                         ' The day is checked with the typed digit already counted.
@@ -349,13 +349,13 @@ Partial Public Class DateTimeBox
                                     End If
                                 End If
                             ElseIf CurrentSegment.Position = 0 And Place.Position > 1 And Place.Position < 5 Then
-                                Dim yearValue As TextValue = MakeTextValue(CStr(IIf(sepIndex = -1, Text.Substring(sepIndex + 1), Text)))
+                                Dim yearValue As String = CStr(IIf(sepIndex = -1, Text.Substring(sepIndex + 1), Text))
                                 If Place.Position = 2 Then
-                                    Text = yearValue.Value.Insert(sepIndex + 1, DefaultMessages.CenturyPrefix)
+                                    Text = yearValue.Insert(sepIndex + 1, DefaultMessages.CenturyPrefix)
                                 ElseIf Place.Position = 3 Then
-                                    Text = yearValue.Value.Insert(sepIndex + 1, CStr(IIf(CInt(yearValue.Value) > 29, "19", "20")))
+                                    Text = yearValue.Insert(sepIndex + 1, CStr(IIf(CInt(yearValue) > 29, "19", "20")))
                                 ElseIf Place.Position = 4 Then
-                                    Text = yearValue.Value.Insert(sepIndex + 1, CStr(IIf(CInt(yearValue.Value) > 300, "1", "2")))
+                                    Text = yearValue.Insert(sepIndex + 1, CStr(IIf(CInt(yearValue) > 300, "1", "2")))
                                 End If
                                 Me.AppendText(strSeparatorCharacter)
                                 CurrentSegment.Position += 1

@@ -72,16 +72,6 @@ Partial Public Class DateTimeBox
             Public IsEditing As Boolean
         End Structure
 
-        Private Structure TextValue
-            Public Value As String
-        End Structure
-
-        Private Function MakeTextValue(ByVal value As String) As TextValue
-            Dim result As TextValue
-            result.Value = value
-            Return result
-        End Function
-
         ''' <summary>
         ''' The time stencils and the year-first date have typing rules. The other dates take
         ''' digits, the separator and backspace as typed.
