@@ -75,8 +75,8 @@ Partial Public Class DateTimeBox
                 Text = ""
                 textLength = 0
             End If
-            If Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ChrW(8) Then
-                If e.KeyChar <> ChrW(8) Then
+            If Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ControlChars.Back Then
+                If e.KeyChar <> ControlChars.Back Then
                     If CStr(e.KeyChar) <> strSeparatorCharacter Then
                         ' Once the text has FullLength characters the digit is dropped. In 12-hour
                         ' stencils, a second digit in a segment past the hours flips AM/PM
@@ -262,8 +262,8 @@ Partial Public Class DateTimeBox
                 Text = ""
                 textLength = 0
             End If
-            If Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ChrW(8) Then
-                If e.KeyChar <> ChrW(8) Then
+            If Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ControlChars.Back Then
+                If e.KeyChar <> ControlChars.Back Then
                     If textLength >= FullLength And Not (Me.SelectedText = Text) Then
                         e.Handled = True
                     Else

@@ -83,7 +83,7 @@ Partial Public Class DateTimeBox
                 Case Stencils.YYYYMMDD
                     VerifyFromDate(e)
                 Case Else
-                    If Not (Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ChrW(8)) Then
+                    If Not (Char.IsDigit(e.KeyChar) Or CStr(e.KeyChar) = strSeparatorCharacter Or e.KeyChar = ControlChars.Back) Then
                         e.Handled = True
                         ShowError(MessageOrDefault(ErrMessageNumericOnly, DefaultMessages.DateFormatFirst & strSeparatorCharacter & DefaultMessages.DateFormatLast))
                     End If
