@@ -17,7 +17,7 @@ Partial Public Class DateTimeBox
         Set(ByVal Value As DateTime)
             m_DateTimeValue = Value
             If IsDate(m_DateTimeValue) Then
-                Dim dt As DateTime = Convert.ToDateTime(m_DateTimeValue)
+                Dim dt As DateTime = m_DateTimeValue
                 If m_Stencil = Stencils.HHMM12 _
                 Or m_Stencil = Stencils.HHMM24 _
                 Or m_Stencil = Stencils.HHMMSS12 _
@@ -200,12 +200,9 @@ Partial Public Class DateTimeBox
                 End If
             End If
 
-            ' Parent is read through Object, so BackColor is looked up at run time. With no parent
-            ' this throws, and the catch below takes it.
-            Dim tempP As New Object
-            tempP = Me.Parent
-            ' The control takes its parent's background colour.
-            Me.BackColor = tempP.BackColor
+            ' The control takes its parent's background colour. With no parent this throws, and the
+            ' catch below takes it.
+            Me.BackColor = Me.Parent.BackColor
         Catch ex As Exception
         End Try
     End Sub

@@ -219,8 +219,7 @@ Public Class XPButton
         Dim brushText As System.Drawing.Brush = New System.Drawing.SolidBrush(Me.ForeColor)
         Dim iX As Integer
         Dim iY As Integer
-        Dim textpos As System.Drawing.Size = e.Graphics.MeasureString(Text, Font).ToSize
-        Dim textWidth As Integer = textpos.Width
+        Dim textWidth As Integer = e.Graphics.MeasureString(Text, Font).ToSize.Width
         Dim tp As Point
 
         iX = 0
