@@ -137,36 +137,26 @@
     End Sub
 
     Private Sub getFirstDay()
-        Dim year, month As String
-
         intDay = 0
-
-        month = dtpMonth
-        year = dtpYear
 
         ' Weekday with Sunday first gives 1 to 7, so this is a 0-based column. A month
         ' starting on Wednesday gives 4 - 1 = 3, so day 1 goes in btn3.
-        intDay = Weekday(Date.Parse(month & " " & WDAY_MIN & ", " & year, Globalization.CultureInfo.InvariantCulture) _
+        intDay = Weekday(Date.Parse(dtpMonth & " " & WDAY_MIN & ", " & dtpYear, Globalization.CultureInfo.InvariantCulture) _
                     , FirstDayOfWeek.Sunday) - 1
     End Sub
 
     Private Sub getLastDay()
-        Dim year, month As String
-
         intLastDay = 0
 
-        month = dtpMonth
-        year = dtpYear
-
-        Select Case month
+        Select Case dtpMonth
             Case "January"
                 intLastDay = WDAY_JAN
 
             Case "February"
                 ' Leap years follow the Gregorian rule: 2000 has 29 days in February, while
                 ' 1900 and 2100 have 28.
-                If (CInt(year) Mod 400 = 0) Or _
-                   (CInt(year) Mod 4 = 0 And Not (CInt(year) Mod 100 = 0)) Then
+                If (CInt(dtpYear) Mod 400 = 0) Or _
+                   (CInt(dtpYear) Mod 4 = 0 And Not (CInt(dtpYear) Mod 100 = 0)) Then
                     intLastDay = 29
                 Else
                     intLastDay = WDAY_FEB
