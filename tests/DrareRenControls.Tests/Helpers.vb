@@ -27,7 +27,7 @@ Module Helpers
         c.PreProcessMessage(Message.Create(c.Handle, WM_SYSCHAR, New IntPtr(AscW(ch)), IntPtr.Zero))
     End Sub
 
-    ' The controls read month names and the PM marker from the current culture.
+    ' The empty value's short date and App's label follow the current culture.
     Sub UseUSCulture()
         Thread.CurrentThread.CurrentCulture = New CultureInfo("en-US")
     End Sub
